@@ -1468,11 +1468,10 @@ Public Class mFrmSK5034
         If CInt(dROW("GHINKUBN")) = 0 Then
             gItemData.intHinkubn = 8
         Else
-            ' GHINKUBN is cut to one digit by dividing by 10. The / operator gives a Double, and
-            ' CInt rounds half to even: 30 and 34 give 3, 35 gives 4, but 25 gives 2. Zero is
-            ' mapped to 8 so it lands in the その他 row. A result other than 0 to 6 or 8 has no
+            ' GHINKUBN is cut to its tens digit by integer division: 15 gives 1, 35 gives 3. Zero
+            ' is mapped to 8 so it lands in the その他 row. A result other than 0 to 6 or 8 has no
             ' pre-built row and is added by subMain_Insert.
-            gItemData.intHinkubn = CInt(CInt(dROW("GHINKUBN")) / 10)
+            gItemData.intHinkubn = CInt(dROW("GHINKUBN")) \ 10
         End If
         ' The count restarts only when the category differs from the previous row's category. A
         ' change of department alone does not restart it, so rows must arrive sorted by department

@@ -106,6 +106,9 @@ Public Class mFrmSK5034
         gFrmMs_Get = Nothing
         gFrm集計明細 = Nothing
         gFrmプリント範囲 = Nothing
+        ' Under Mono, closing this form from inside the range form's modal loop does not end
+        ' Application.Run, so the message loops are ended here.
+        Application.Exit()
 
     End Sub
     Private Sub mFrmSK5034_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -1438,8 +1438,8 @@ Public Class mFrmSK5034
 
 #End Region
     ''' <summary>
-    ''' The per-category count is reset for each source table, but intHinkubn_Back carries over from
-    ''' the previous call.
+    ''' The per-category count is reset for each source table, but intHinkubn_Back and intBumon_Back
+    ''' carry over from the previous call.
     ''' </summary>
     Private Sub subdtbData_To_dtbMain_Syori(ByVal intType As Integer, intYoko As Integer)
         Dim intI As Integer
@@ -1476,10 +1476,9 @@ Public Class mFrmSK5034
             ' pre-built row and is added by subMain_Insert.
             gItemData.intHinkubn = CInt(dROW("GHINKUBN")) \ 10
         End If
-        ' The count restarts only when the category differs from the previous row's category. A
-        ' change of department alone does not restart it, so rows must arrive sorted by department
-        ' and category for HIN_n to count one department and category.
-        If gItemData.intHinkubn = intHinkubn_Back Then
+        ' The count restarts when the category or the department differs from the previous row's, so
+        ' rows must arrive sorted by department and category for HIN_n to count one department and category.
+        If gItemData.intHinkubn = intHinkubn_Back And gItemData.intBumon = intBumon_Back Then
         Else
             intHinban_Count = 0
         End If
@@ -1501,6 +1500,7 @@ Public Class mFrmSK5034
             subMain_Update(9, DrBumon_FIND, dROW)
         End If
         intHinkubn_Back = gItemData.intHinkubn
+        intBumon_Back = gItemData.intBumon
 
     End Sub
     ''' <summary>
@@ -2605,6 +2605,7 @@ Public Class mFrmSK5034
             intGetDate = CInt(Replace(.txt日付From.Text, "/", ""))
             intSIRADate_E = CInt(Replace(.txt年月日From.Text, "/", ""))
             intHinkubn_Back = 0
+            intBumon_Back = 0
             intHinban_Count = 0
             gdtbMain.Clear()
             .CntFP.mcntFPintPbar(1) = 1

@@ -93,6 +93,7 @@ Public Module modSK5034
     Public intHinban_Count As Integer
     Public intHinban_CountT As Integer
     Public intHinkubn_Back As Integer
+    Public intBumon_Back As Integer
 
     '--- 画面定義
     Public gudt項目Data(23) As udt項目Data

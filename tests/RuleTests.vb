@@ -56,6 +56,13 @@ Partial Public Class ProgramTests
         Assert.Equal(1D, CDec(Row(901, 8)("HIN_0")))
     End Sub
 
+    <Fact> Public Sub R04_品番数は部門が変われば数え直す()
+        subCase901()
+        subDepts(101, 901)
+        subFetch()
+        Assert.Equal(1D, CDec(Row(901, 1)("HIN_4")))          ' Z-017, right after 101's Z-102 of the same 品番区分
+    End Sub
+
     <Fact> Public Sub R05_集計_範囲()
         Assert.Equal(New String() {"Z-001", "Z-002", "Z-003"}, Hinbans(Sub(f)
                                                                         f.gPara取得(53).blnGetFlag = True

@@ -8,7 +8,7 @@ Public Module modTest
     Public ReadOnly gstrDefFile As String = Path.Combine(gstrIniDir, "SK5034_発注進行表.xml")
     Public ReadOnly gstrSetFile As String = Path.Combine(gstrIniDir, "共通設定.xml")
 
-    ''' <summary>Department 901 (plus one 2031 row of 101). Periods from 2031/01/05 with 締日 20:
+    ''' <summary>Department 901 (plus a supply row of 101 in P0 and an order of 101 in P4). Periods from 2031/01/05 with 締日 20:
     ''' P0 12/21–1/20, P1 1/21–2/20, P2 2/21–3/20 (holds the base date 2031/03/01), P3 3/21–4/20, P4 4/21–5/20.</summary>
     Private ReadOnly mstrData As String =
         "INSERT INTO mbumon VALUES (1, 901, 'テスト部門', 9, 90);" &
@@ -20,7 +20,7 @@ Public Module modTest
         " (1,9,90,901,1001,5001,'Z-011',1,15,20310110,20300101,NULL,2800,7000), (1,9,90,901,1001,5001,'Z-012',1,0,20310201,20300101,NULL,1000,4000)," &
         " (1,9,90,901,1001,5001,'Z-013',1,0,20310205,20300101,20310210,1,9000), (1,9,90,901,1001,5001,'Z-014',1,35,20310301,20300101,NULL,1200,3000)," &
         " (1,9,90,901,1001,5001,'Z-015',1,15,20310401,20300101,20310410,2000,5000), (1,9,90,901,1001,5001,'Z-016',1,15,20310405,20300101,NULL,3000,6000)," &
-        " (1,9,90,901,1001,5001,'Z-017',1,15,20310501,20300101,20310505,2000,8000);"
+        " (1,9,90,901,1001,5001,'Z-017',1,15,20310501,20300101,20310505,2000,8000), (1,1,10,101,1001,5001,'Z-102',1,15,20310510,20300101,NULL,100,300);"
     Private Const cstrClean As String = "DELETE FROM tsiire WHERE hinban LIKE 'Z-%'; DELETE FROM thacyu WHERE hinban LIKE 'Z-%'; DELETE FROM mbumon WHERE bumon = 901;"
 
     Public Sub subSql(ByVal strSql As String)

@@ -610,7 +610,7 @@ Public Class RptSK5034_Out
                             dtbTitle.Rows.Add(drowTitle)
                         End If
 
-                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 10 Then
+                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 11 Then
                             intJ = intJ + 1
                             drowTitle = dtbTitle.NewRow
                             drowTitle("POSY") = .gudt項目Data(i).mintPosY

@@ -1278,7 +1278,7 @@ Public Class mFrmSK5034
 
             fncCSV_Write_Item = True
 
-            ' Only periods 0 to 6 are written, so the _9 totals and period 7 are not in the CSV.
+            ' Only periods 0 to 6 are written, so the _9 totals are not in the CSV.
             ' The progress bar maximum is the row count minus 1 because the index starts at 0.
             For intI = 0 To (intLOOP_CNT - 1)
 
@@ -1585,8 +1585,7 @@ Public Class mFrmSK5034
             Case 9
                 rowFind("UKEI_9") = CDec(rowFind("UKEI_9")) + decUKEI
                 rowFind("DKEI_9") = CDec(rowFind("DKEI_9")) + decDKEI
-                ' HIN_9 is recomputed from the seven period counts rather than accumulated. It
-                ' therefore never includes period 7, while UKEI_9 and DKEI_9 do.
+                ' HIN_9 is recomputed from the seven period counts rather than accumulated.
                 rowFind("HIN_9") = CInt(rowFind("HIN_0")) + CInt(rowFind("HIN_1")) + CInt(rowFind("HIN_2")) + CInt(rowFind("HIN_3")) + CInt(rowFind("HIN_4")) + CInt(rowFind("HIN_5")) + CInt(rowFind("HIN_6"))
         End Select
 
@@ -1790,8 +1789,7 @@ Public Class mFrmSK5034
     ''' before any output. gintPrintType is set to 1, 2 or 3 before mFrmRptPrint opens.
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        ' A new report form is created for each event, and its reference is dropped after
-        ' ShowDialog.
+        ' A new report form is created for each event, and it is disposed after ShowDialog.
         Dim frmPrintOut As New mFrmRptPrint
         Dim intSTATUS As Integer
         Dim frmSetting As FrmSK5034_設定
@@ -1800,6 +1798,7 @@ Public Class mFrmSK5034
                 Case 17
                     frmSetting = New FrmSK5034_設定
                     frmSetting.ShowDialog()
+                    frmSetting.Dispose()
                     frmSetting = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 Case 1
@@ -1818,6 +1817,7 @@ Public Class mFrmSK5034
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 1
                             frmPrintOut.ShowDialog()
+                            frmPrintOut.Dispose()
                             frmPrintOut = Nothing
                         End If
                     End If
@@ -1839,6 +1839,7 @@ Public Class mFrmSK5034
 
                             gintPrintType = 2
                             frmPrintOut.ShowDialog()
+                            frmPrintOut.Dispose()
                             frmPrintOut = Nothing
 
                             With gobjCommDB
@@ -1874,6 +1875,7 @@ Public Class mFrmSK5034
                             If intSTATUS = 0 Then
                                 gintPrintType = 3
                                 frmPrintOut.ShowDialog()
+                                frmPrintOut.Dispose()
                                 frmPrintOut = Nothing
                             End If
                         Else
@@ -2593,7 +2595,7 @@ Public Class mFrmSK5034
             '   処理実行確認メッセージ出力
             '-----------------------------------------------------------------------
             Fncデータ取得実行 = True
-            ' The progress bar runs 0 to 13. Steps 1 to 3 cover setup, 4 to 11 cover the eight
+            ' The progress bar runs 0 to 13. Steps 1 to 3 cover setup, 4 to 10 cover the seven
             ' periods (intI + 4), 12 is the sort and 13 is done.
             .CntFP.mcntFPintPbar(0) = 13
             .CntFP.mcntFPintPbar(1) = 0
@@ -2624,10 +2626,8 @@ Public Class mFrmSK5034
             ' gdtbMain keeps only the zero rows from Sub基本テーブル作成. If it is after the last period,
             ' every period takes the supply branch.
             intLASTSIRE = 9999
-            ' Eight periods are fetched, but gdtbMain only has columns for periods 0 to 6. Rows
-            ' from period 7 reach subMain_Update with intYoko 7, which matches no case, so they
-            ' add only to the _9 columns.
-            For intI = 0 To 7
+            ' Seven periods are fetched, one for each period column 0 to 6 of gdtbMain.
+            For intI = 0 To 6
                 .CntFP.mcntFPintPbar(1) = intI + 4
                 .CntFP.cntsubFP_Disp(6)
                 '仕入数
@@ -2666,10 +2666,10 @@ Public Class mFrmSK5034
 
 
         If Fncデータ取得実行 = True Then
-            ' Only on success is the running count replaced by the row count of gdtbMain.
+            ' On success the running count is replaced by the row count of gdtbMain.
             ' Sub基本テーブル作成 adds eight zero rows per department, so this count is above zero
-            ' whenever any department was chosen, even when no data matched. On failure the count
-            ' keeps whatever the fetch functions added to it.
+            ' whenever any department was chosen, even when no data matched. On failure (中止) the
+            ' count is 0, so no output follows on the part that was fetched.
             mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
             If mdecRec_Cnt = 0 Then
                 With gobjCommDB
@@ -2708,6 +2708,8 @@ Public Class mFrmSK5034
                     .CntFP.cntsubFP_Disp(6)
                 End With
             End If
+        Else
+            mdecRec_Cnt = 0
         End If
         gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)

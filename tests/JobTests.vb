@@ -110,6 +110,33 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain(Forms(), Function(f) TypeOf f Is mFrmRptPrint)
     End Sub
 
+    <Fact> Public Sub H02_中止_取得の途中ならF5は帳票を出さない()
+        subCase901()
+        ' 中止 on the second query (P1's supply), after P0's supply has been fetched
+        Dim intShown = 0
+        Dim hnd As EventHandler = Sub(s, e)
+                                      If Not gFrm集計明細.Visible Then Exit Sub
+                                      intShown += 1
+                                      If intShown = 2 Then Priv(gFrm集計明細, "sub中止")
+                                  End Sub
+        UI(Sub() AddHandler gFrm集計明細.VisibleChanged, hnd)
+        Try
+            Dim ar = Press(5)
+            Dim dtEnd = Now.AddSeconds(60)
+            Dim frmRpt As Form = Nothing
+            While Not ar.IsCompleted AndAlso frmRpt Is Nothing AndAlso Now < dtEnd
+                Threading.Thread.Sleep(100)
+                frmRpt = Forms().FirstOrDefault(Function(f) TypeOf f Is mFrmRptPrint AndAlso f.Visible)
+            End While
+            If frmRpt IsNot Nothing Then frmRpt.Invoke(New MethodInvoker(AddressOf frmRpt.Close))
+            WaitDone(ar)
+            Assert.Equal(2, intShown)
+            Assert.Null(frmRpt)
+        Finally
+            UI(Sub() RemoveHandler gFrm集計明細.VisibleChanged, hnd)
+        End Try
+    End Sub
+
     <Fact> Public Sub Z99_F1_担当者の変更を終了時に保存()
         Dim ar = Press(13)
         Dim box = WaitForm(Function(f) f.Text = "担当者")

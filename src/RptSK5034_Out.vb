@@ -17,7 +17,7 @@ Public Class RptSK5034_Out
     ''' hold its final rows by then. Rows added afterwards are neither fetched nor counted in the
     ''' progress bar.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     Dim mintMaxPage As Integer
     Dim mintPage As Integer
     Dim mbln1LinePrint As Boolean
@@ -43,7 +43,7 @@ Public Class RptSK5034_Out
 
         ' The progress bar maximum is the row count fixed at construction, matching the position
         ' that FetchData reports after each row.
-        gFrmプリント範囲.CntFP.mcntFPintPbar(0) = mintDitailMax
+        gFrmプリント範囲.CntFP.mcntFPintPbar(0) = mintDetailMax
 
         ' The report runs unbound, so every field the layout binds must be registered here by
         ' exactly these names before FetchData assigns to them.
@@ -122,7 +122,7 @@ Public Class RptSK5034_Out
 
         ' mintI runs from 0 to Rows.Count - 1. Once it passes the last row, EOF ends the detail
         ' pass. With an empty table the first call ends at once and no detail rows print.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -382,7 +382,7 @@ Public Class RptSK5034_Out
         Dim strsort As String = " POSY "
 
         ' PageTitleにセットする検索条件の変数定義とデータテーブル生成 
-        Call subdtbTilet_New_Set(dtbTitle_New)
+        Call subdtbTitle_New_Set(dtbTitle_New)
 
         '指定された項目のタイトルをデータテーブルへ格納　
         intJ = -1
@@ -559,7 +559,7 @@ Public Class RptSK5034_Out
     ''' Rows that never set TO or TOFLAG fall back to these defaults, "" and 0, so the header shows
     ''' no range for them. Sub検索条件設定 relies on TOFLAG never being DBNull when it calls CInt.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         dtbtitle.Clear()
 
         dtbtitle.Columns.Add("NAME", GetType(String))
@@ -841,7 +841,7 @@ Public Class RptSK5034_Out
                             drowTitle("POSY") = .gudt項目Data(i).mintPosY
                             drowTitle("NAME") = Replace(.gudt項目Data(i).mstrName, "*", "")
                             drowTitle("FROM") = gFrmプリント範囲.txt品番From.Text
-                            drowTitle("TO") = gFrmプリント範囲.txt品番to.Text
+                            drowTitle("TO") = gFrmプリント範囲.txt品番To.Text
                             drowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(drowTitle)
                         End If

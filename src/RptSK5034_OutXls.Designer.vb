@@ -100,7 +100,7 @@ Partial Class RptSK5034_Out
         Me.Label8 = CType(Me.Detail.Controls(3), DataDynamics.ActiveReports.Label)
         Me.lblUkei0 = CType(Me.Detail.Controls(4), DataDynamics.ActiveReports.Label)
         Me.Label10 = CType(Me.Detail.Controls(5), DataDynamics.ActiveReports.Label)
-        Me.lblukei1 = CType(Me.Detail.Controls(6), DataDynamics.ActiveReports.Label)
+        Me.lblUkei1 = CType(Me.Detail.Controls(6), DataDynamics.ActiveReports.Label)
         Me.Label12 = CType(Me.Detail.Controls(7), DataDynamics.ActiveReports.Label)
         Me.lblUkei2 = CType(Me.Detail.Controls(8), DataDynamics.ActiveReports.Label)
         Me.Label14 = CType(Me.Detail.Controls(9), DataDynamics.ActiveReports.Label)
@@ -110,7 +110,7 @@ Partial Class RptSK5034_Out
         Me.Label18 = CType(Me.Detail.Controls(13), DataDynamics.ActiveReports.Label)
         Me.lblUkei5 = CType(Me.Detail.Controls(14), DataDynamics.ActiveReports.Label)
         Me.Label21 = CType(Me.Detail.Controls(15), DataDynamics.ActiveReports.Label)
-        Me.lblUkie6 = CType(Me.Detail.Controls(16), DataDynamics.ActiveReports.Label)
+        Me.lblUkei6 = CType(Me.Detail.Controls(16), DataDynamics.ActiveReports.Label)
         Me.Label23 = CType(Me.Detail.Controls(17), DataDynamics.ActiveReports.Label)
         Me.lblUkei9 = CType(Me.Detail.Controls(18), DataDynamics.ActiveReports.Label)
         Me.Label25 = CType(Me.Detail.Controls(19), DataDynamics.ActiveReports.Label)
@@ -288,7 +288,7 @@ Partial Class RptSK5034_Out
     Private Label8 As DataDynamics.ActiveReports.Label
     Private lblUkei0 As DataDynamics.ActiveReports.Label
     Private Label10 As DataDynamics.ActiveReports.Label
-    Private lblukei1 As DataDynamics.ActiveReports.Label
+    Private lblUkei1 As DataDynamics.ActiveReports.Label
     Private Label12 As DataDynamics.ActiveReports.Label
     Private lblUkei2 As DataDynamics.ActiveReports.Label
     Private Label14 As DataDynamics.ActiveReports.Label
@@ -298,7 +298,7 @@ Partial Class RptSK5034_Out
     Private Label18 As DataDynamics.ActiveReports.Label
     Private lblUkei5 As DataDynamics.ActiveReports.Label
     Private Label21 As DataDynamics.ActiveReports.Label
-    Private lblUkie6 As DataDynamics.ActiveReports.Label
+    Private lblUkei6 As DataDynamics.ActiveReports.Label
     Private Label23 As DataDynamics.ActiveReports.Label
     Private lblUkei9 As DataDynamics.ActiveReports.Label
     Private Label25 As DataDynamics.ActiveReports.Label

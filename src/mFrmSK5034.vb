@@ -27,7 +27,7 @@ Public Class mFrmSK5034
     Private mintBakGot_e As Integer
     Private mblnBumonFree_Get As Boolean = False
     Private mblnMakerFree_Get As Boolean = False
-    Private mblnkisetFree_Get As Boolean = False
+    Private mblnKisetuFree_Get As Boolean = False
     ''' <summary>
     ''' XmlSerializer uses these field names as element names, so renaming a field stops an existing
     ''' file from filling it. Every definition string is split and indexed by position below.
@@ -186,7 +186,7 @@ Public Class mFrmSK5034
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
-        gintInt複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
+        gintIni複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
         gstrIniCSV_READ_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast
@@ -232,7 +232,7 @@ Public Class mFrmSK5034
     ''' This form is disabled and tiny (see the designer). The range form shown modally at the end
     ''' is the working screen, and closing it closes this form, which ends Application.Run.
     ''' </summary>
-    Private Sub FrmSK5034_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub mFrmSK5034_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         '------------------------------------------------------------------------------------
         '項目定義の初期化
         '------------------------------------------------------------------------------------
@@ -385,10 +385,10 @@ Public Class mFrmSK5034
 
         ' An empty first command-line part gives type 0. Val turns non-numeric text into 0 instead
         ' of throwing and reads only a leading number, so "3x" gives 3.
-        If gudtCommandData(1).mstrConnand = "" Then
+        If gudtCommandData(1).mstrCommand = "" Then
             gint処理タイプ = 0
         Else
-            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrConnand))
+            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrCommand))
         End If
     End Sub
 #Region "Sub Xml画面定義_Read Xml画面定義_Read"
@@ -809,15 +809,15 @@ Public Class mFrmSK5034
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
 
@@ -1056,9 +1056,9 @@ Public Class mFrmSK5034
                             mblnMakerFree_Get = True
                         End If
                     Case 105
-                        If mblnkisetFree_Get = False Then
+                        If mblnKisetuFree_Get = False Then
                             .Sub季節自由選択()
-                            mblnkisetFree_Get = True
+                            mblnKisetuFree_Get = True
                         End If
                 End Select
 
@@ -1384,13 +1384,13 @@ Public Class mFrmSK5034
         End With
 
         ' The total line carries only the ＴＴＬ label in the second column; no sums are written.
-        If FncCSV_Total_Writr() = False Then
+        If FncCSV_Total_Write() = False Then
             Return False
         End If
     End Function
 
 #End Region
-    Private Function FncCSV_Total_Writr() As Boolean
+    Private Function FncCSV_Total_Write() As Boolean
         '------------------------------
         '   ＣＳＶトータル書込み
         '------------------------------
@@ -1400,7 +1400,7 @@ Public Class mFrmSK5034
 
         Dim strCSV_DATA As String
 
-        FncCSV_Total_Writr = True
+        FncCSV_Total_Write = True
 
 
         strCSV_DATA = ""
@@ -1409,7 +1409,7 @@ Public Class mFrmSK5034
         strCSV_DATA = strCSV_DATA & "ＴＴＬ,"
 
         If FncCSV_Write(strCSV_DATA) = False Then
-            FncCSV_Total_Writr = False
+            FncCSV_Total_Write = False
         End If
 
     End Function
@@ -1599,7 +1599,7 @@ Public Class mFrmSK5034
         With gFrm集計明細
             intRowMAX = .gudtOutTable_1.Rows.Count
             For intI = 0 To intRowMAX - 1
-                Call SuBRowData_Syori_Sub(intType, .gudtOutTable_1.Rows(intI))
+                Call subRowData_Syori_Sub(intType, .gudtOutTable_1.Rows(intI))
             Next
         End With
     End Sub
@@ -1610,7 +1610,7 @@ Public Class mFrmSK5034
     ''' division by 10 happens when the merged rows move to gdtbMain, where each merged row counts
     ''' once toward HIN_n.
     ''' </summary>
-    Private Sub SuBRowData_Syori_Sub(ByVal intType As Integer, ByVal dROW As DataRow)
+    Private Sub subRowData_Syori_Sub(ByVal intType As Integer, ByVal dROW As DataRow)
         Dim intNO() As Object
         Dim DrBumon_FIND As DataRow
         ReDim intNO(2)
@@ -1868,7 +1868,7 @@ Public Class mFrmSK5034
                             End With
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
-                            intSTATUS = subPDFFile_Out()
+                            intSTATUS = fncPDFFile_Out()
 
                             ' The report form opens for PDF output only when the file dialog
                             ' returned status 0.
@@ -2265,14 +2265,14 @@ Public Class mFrmSK5034
             If gudt項目Data(16).mintFlag = 1 Then
                 ' 品番 is compared as text and passed through gstrHINBANFrom and gstrHINBANTo
                 ' instead of lngFrom and lngTo; its filter flag is gPara基本(26).
-                If CStr(gFrmプリント範囲.txt品番From.Text).Trim = "" And CStr(gFrmプリント範囲.txt品番to.Text) >= "zzzzzzzzzzzzzzz" Then
+                If CStr(gFrmプリント範囲.txt品番From.Text).Trim = "" And CStr(gFrmプリント範囲.txt品番To.Text) >= "zzzzzzzzzzzzzzz" Then
                     '入力なし
                 Else
                     .gPara基本(26).blnWhereFlag = True
 
                     If gudt項目Data(16).mintToTxtFlag = 1 Then
                         .gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
-                        .gstrHINBANTo = gFrmプリント範囲.txt品番to.Text
+                        .gstrHINBANTo = gFrmプリント範囲.txt品番To.Text
                     Else
                         .gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
                         .gstrHINBANTo = gFrmプリント範囲.txt品番From.Text
@@ -2508,12 +2508,12 @@ Public Class mFrmSK5034
 
     End Sub
 #End Region
-#Region "Function subPDFFile_Out() As Integer"
+#Region "Function fncPDFFile_Out() As Integer"
     ''' <summary>
     ''' The CSV file-dialog fields of gobjCommDB are reused for the PDF name. The PDF folder is
     ''' always the fixed one, with no last-used path. The dialog status is returned unchanged.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
 
         Dim strWRITE_FILE_NAME As String
         Dim intWRITE_STATUS As Integer
@@ -2565,7 +2565,7 @@ Public Class mFrmSK5034
                 End With
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End Select
-        subPDFFile_Out = intWRITE_STATUS
+        fncPDFFile_Out = intWRITE_STATUS
 
     End Function
 #End Region
@@ -2840,7 +2840,7 @@ Public Class mFrmSK5034
     ''' True returns False, which stops the period loop.
     ''' </summary>
     Private Function Fnc発注データ取得_前月(ByVal intI As Integer, ByVal blnSIEnddate As Boolean) As Boolean
-        Dim blnFla As Boolean = True
+        Dim blnFlag As Boolean = True
         With gFrm集計明細
             'パラメータクリア
             .subPara_new()
@@ -2884,15 +2884,15 @@ Public Class mFrmSK5034
 
             Else
 
-                blnFla = False
+                blnFlag = False
             End If
 
         End With
-        Fnc発注データ取得_前月 = blnFla
+        Fnc発注データ取得_前月 = blnFlag
 
     End Function
     Private Function Fnc発注データ取得_当月(ByVal intI As Integer, ByVal blnSIEnddate As Boolean) As Boolean
-        Dim blnFla As Boolean = True
+        Dim blnFlag As Boolean = True
 
         With gFrm集計明細
             'パラメータクリア
@@ -2934,10 +2934,10 @@ Public Class mFrmSK5034
                 Call subdtbData_To_dtbSUB_Syori(2)     '問題の取得
 
             Else
-                blnFla = False
+                blnFlag = False
             End If
         End With
-        Fnc発注データ取得_当月 = blnFla
+        Fnc発注データ取得_当月 = blnFlag
 
     End Function
     ''' <summary>
@@ -2945,7 +2945,7 @@ Public Class mFrmSK5034
     ''' sort set below for the per-category count. Type 1 merges them into gdtbSUB.
     ''' </summary>
     Private Function Fnc仕入データ取得(ByVal intI As Integer, ByVal intType As Integer) As Boolean
-        Dim blnFla As Boolean = True
+        Dim blnFlag As Boolean = True
         With gFrm集計明細
             'パラメータクリア
             .subPara_new()
@@ -3002,10 +3002,10 @@ Public Class mFrmSK5034
                 End If
 
             Else
-                blnFla = False
+                blnFlag = False
             End If
         End With
-        Fnc仕入データ取得 = blnFla
+        Fnc仕入データ取得 = blnFlag
 
     End Function
     ''' <summary>

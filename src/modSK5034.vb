@@ -17,7 +17,7 @@ Public Module modSK5034
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String
     Public gstrIniCSV_READ_PATH As String
     Public gstrIniCSV_READ_PATHLast As String
@@ -213,7 +213,7 @@ Public Module modSK5034
 
     ''' <summary>One comma-separated part of the command line.</summary>
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     ''' <summary>The fetched row being merged into gdtbSUB or gdtbMain.</summary>

@@ -11,19 +11,14 @@ Public Class RptSK5034_Out
     ''' </summary>
     Dim i As Integer = 1
     Dim mintGyo As Integer
-    Dim mintDataMax As Integer
     ''' <summary>
     ''' This field initialiser runs when the report object is constructed, so gdtbMain must already
     ''' hold its final rows by then. Rows added afterwards are neither fetched nor counted in the
     ''' progress bar.
     ''' </summary>
     Dim mintDetailMax As Integer = gdtbMain.Rows.Count
-    Dim mintMaxPage As Integer
     Dim mintPage As Integer
     Dim mbln1LinePrint As Boolean
-    Dim mintSeq As Integer
-    Dim mintTenpo As Integer
-    Dim mintInitFlag As Integer
 
     ''' <summary>
     ''' Shared scratch values, overwritten for each period in FetchData.

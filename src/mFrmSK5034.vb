@@ -19,10 +19,6 @@ Public Class mFrmSK5034
 	Private serializer As New XmlSerializer(GetType(XmlData))
 
     Private mdecRec_Cnt As Decimal
-    Private mdecRec_Cnt_M As Decimal                            '--- Table出力件数
-    Private mdecRec_Cnt_T As Decimal                            '--- Table出力件数
-    Private mTxtBox As NnsTextBox.NnsTextBox                    '---
-    Private mintTag As Integer                                  '---
     Private mstrCommand As String
     Private mintBakGot_e As Integer
     Private mblnBumonFree_Get As Boolean = False
@@ -646,53 +642,50 @@ Public Class mFrmSK5034
     ''' to 38, so each string needs 39 fields. CBool reads "0" and "1" as False and True.
     ''' </summary>
     Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intW As Integer
 
-        intW = intI
+        gudtチェックボックス項目Data(intI).mintFlag = CInt(strData(1))
+        gudtチェックボックス項目Data(intI).mstrGbxNm = strData(2)
+        gudtチェックボックス項目Data(intI).mintLocationX = CInt(strData(3))
+        gudtチェックボックス項目Data(intI).mintLocationY = CInt(strData(4))
+        gudtチェックボックス項目Data(intI).mintSizeWidth = CInt(strData(5))
+        gudtチェックボックス項目Data(intI).mintSizeHeight = CInt(strData(6))
 
-        gudtチェックボックス項目Data(intW).mintFlag = CInt(strData(1))
-        gudtチェックボックス項目Data(intW).mstrGbxNm = strData(2)
-        gudtチェックボックス項目Data(intW).mintLocationX = CInt(strData(3))
-        gudtチェックボックス項目Data(intW).mintLocationY = CInt(strData(4))
-        gudtチェックボックス項目Data(intW).mintSizeWidth = CInt(strData(5))
-        gudtチェックボックス項目Data(intW).mintSizeHeight = CInt(strData(6))
+        gudtチェックボックス項目Data(intI).mblnchkNm1Flag = CBool(strData(7))
+        gudtチェックボックス項目Data(intI).mintchkNm1_X = CInt(strData(8))
+        gudtチェックボックス項目Data(intI).mintchkNm1_Y = CInt(strData(9))
+        gudtチェックボックス項目Data(intI).mstrchkNm1 = strData(10).Trim
 
-        gudtチェックボックス項目Data(intW).mblnchkNm1Flag = CBool(strData(7))
-        gudtチェックボックス項目Data(intW).mintchkNm1_X = CInt(strData(8))
-        gudtチェックボックス項目Data(intW).mintchkNm1_Y = CInt(strData(9))
-        gudtチェックボックス項目Data(intW).mstrchkNm1 = (strData(10)).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm2Flag = CBool(strData(11))
+        gudtチェックボックス項目Data(intI).mintchkNm2_X = CInt(strData(12))
+        gudtチェックボックス項目Data(intI).mintchkNm2_Y = CInt(strData(13))
+        gudtチェックボックス項目Data(intI).mstrchkNm2 = strData(14).Trim
 
-        gudtチェックボックス項目Data(intW).mblnchkNm2Flag = CBool(strData(11))
-        gudtチェックボックス項目Data(intW).mintchkNm2_X = CInt(strData(12))
-        gudtチェックボックス項目Data(intW).mintchkNm2_Y = CInt(strData(13))
-        gudtチェックボックス項目Data(intW).mstrchkNm2 = (strData(14)).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm3Flag = CBool(strData(15))
+        gudtチェックボックス項目Data(intI).mintchkNm3_X = CInt(strData(16))
+        gudtチェックボックス項目Data(intI).mintchkNm3_Y = CInt(strData(17))
+        gudtチェックボックス項目Data(intI).mstrchkNm3 = strData(18).Trim
 
-        gudtチェックボックス項目Data(intW).mblnchkNm3Flag = CBool(strData(15))
-        gudtチェックボックス項目Data(intW).mintchkNm3_X = CInt(strData(16))
-        gudtチェックボックス項目Data(intW).mintchkNm3_Y = CInt(strData(17))
-        gudtチェックボックス項目Data(intW).mstrchkNm3 = (strData(18)).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm4Flag = CBool(strData(19))
+        gudtチェックボックス項目Data(intI).mintchkNm4_X = CInt(strData(20))
+        gudtチェックボックス項目Data(intI).mintchkNm4_Y = CInt(strData(21))
+        gudtチェックボックス項目Data(intI).mstrchkNm4 = strData(22).Trim
 
-        gudtチェックボックス項目Data(intW).mblnchkNm4Flag = CBool(strData(19))
-        gudtチェックボックス項目Data(intW).mintchkNm4_X = CInt(strData(20))
-        gudtチェックボックス項目Data(intW).mintchkNm4_Y = CInt(strData(21))
-        gudtチェックボックス項目Data(intW).mstrchkNm4 = (strData(22)).Trim
-
-        gudtチェックボックス項目Data(intW).mblnchkNm5Flag = CBool(strData(23))
-        gudtチェックボックス項目Data(intW).mintchkNm5_X = CInt(strData(24))
-        gudtチェックボックス項目Data(intW).mintchkNm5_Y = CInt(strData(25))
-        gudtチェックボックス項目Data(intW).mstrchkNm5 = (strData(26)).Trim
-        gudtチェックボックス項目Data(intW).mblnchkNm6Flag = CBool(strData(27))
-        gudtチェックボックス項目Data(intW).mintchkNm6_X = CInt(strData(28))
-        gudtチェックボックス項目Data(intW).mintchkNm6_Y = CInt(strData(29))
-        gudtチェックボックス項目Data(intW).mstrchkNm6 = (strData(30)).Trim
-        gudtチェックボックス項目Data(intW).mblnchkNm7Flag = CBool(strData(31))
-        gudtチェックボックス項目Data(intW).mintchkNm7_X = CInt(strData(32))
-        gudtチェックボックス項目Data(intW).mintchkNm7_Y = CInt(strData(33))
-        gudtチェックボックス項目Data(intW).mstrchkNm7 = (strData(34)).Trim
-        gudtチェックボックス項目Data(intW).mblnchkNm8Flag = CBool(strData(35))
-        gudtチェックボックス項目Data(intW).mintchkNm8_X = CInt(strData(36))
-        gudtチェックボックス項目Data(intW).mintchkNm8_Y = CInt(strData(37))
-        gudtチェックボックス項目Data(intW).mstrchkNm8 = (strData(38)).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm5Flag = CBool(strData(23))
+        gudtチェックボックス項目Data(intI).mintchkNm5_X = CInt(strData(24))
+        gudtチェックボックス項目Data(intI).mintchkNm5_Y = CInt(strData(25))
+        gudtチェックボックス項目Data(intI).mstrchkNm5 = strData(26).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm6Flag = CBool(strData(27))
+        gudtチェックボックス項目Data(intI).mintchkNm6_X = CInt(strData(28))
+        gudtチェックボックス項目Data(intI).mintchkNm6_Y = CInt(strData(29))
+        gudtチェックボックス項目Data(intI).mstrchkNm6 = strData(30).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm7Flag = CBool(strData(31))
+        gudtチェックボックス項目Data(intI).mintchkNm7_X = CInt(strData(32))
+        gudtチェックボックス項目Data(intI).mintchkNm7_Y = CInt(strData(33))
+        gudtチェックボックス項目Data(intI).mstrchkNm7 = strData(34).Trim
+        gudtチェックボックス項目Data(intI).mblnchkNm8Flag = CBool(strData(35))
+        gudtチェックボックス項目Data(intI).mintchkNm8_X = CInt(strData(36))
+        gudtチェックボックス項目Data(intI).mintchkNm8_Y = CInt(strData(37))
+        gudtチェックボックス項目Data(intI).mstrchkNm8 = strData(38).Trim
 
     End Sub
 #End Region
@@ -702,53 +695,50 @@ Public Class mFrmSK5034
     ''' 7.
     ''' </summary>
     Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intW As Integer
 
-        intW = intI
+        gudtラジオボックス項目Data(intI).mintFlag = CInt(strData(1))
+        gudtラジオボックス項目Data(intI).mstrGbxNm = strData(2)
+        gudtラジオボックス項目Data(intI).mintLocationX = CInt(strData(3))
+        gudtラジオボックス項目Data(intI).mintLocationY = CInt(strData(4))
+        gudtラジオボックス項目Data(intI).mintSizeWidth = CInt(strData(5))
+        gudtラジオボックス項目Data(intI).mintSizeHeight = CInt(strData(6))
 
-        gudtラジオボックス項目Data(intW).mintFlag = CInt(strData(1))
-        gudtラジオボックス項目Data(intW).mstrGbxNm = strData(2)
-        gudtラジオボックス項目Data(intW).mintLocationX = CInt(strData(3))
-        gudtラジオボックス項目Data(intW).mintLocationY = CInt(strData(4))
-        gudtラジオボックス項目Data(intW).mintSizeWidth = CInt(strData(5))
-        gudtラジオボックス項目Data(intW).mintSizeHeight = CInt(strData(6))
+        gudtラジオボックス項目Data(intI).mblnchkNm1Flag = CBool(strData(7))
+        gudtラジオボックス項目Data(intI).mintchkNm1_X = CInt(strData(8))
+        gudtラジオボックス項目Data(intI).mintchkNm1_Y = CInt(strData(9))
+        gudtラジオボックス項目Data(intI).mstrchkNm1 = strData(10).Trim
 
-        gudtラジオボックス項目Data(intW).mblnchkNm1Flag = CBool(strData(7))
-        gudtラジオボックス項目Data(intW).mintchkNm1_X = CInt(strData(8))
-        gudtラジオボックス項目Data(intW).mintchkNm1_Y = CInt(strData(9))
-        gudtラジオボックス項目Data(intW).mstrchkNm1 = (strData(10)).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm2Flag = CBool(strData(11))
+        gudtラジオボックス項目Data(intI).mintchkNm2_X = CInt(strData(12))
+        gudtラジオボックス項目Data(intI).mintchkNm2_Y = CInt(strData(13))
+        gudtラジオボックス項目Data(intI).mstrchkNm2 = strData(14).Trim
 
-        gudtラジオボックス項目Data(intW).mblnchkNm2Flag = CBool(strData(11))
-        gudtラジオボックス項目Data(intW).mintchkNm2_X = CInt(strData(12))
-        gudtラジオボックス項目Data(intW).mintchkNm2_Y = CInt(strData(13))
-        gudtラジオボックス項目Data(intW).mstrchkNm2 = (strData(14)).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm3Flag = CBool(strData(15))
+        gudtラジオボックス項目Data(intI).mintchkNm3_X = CInt(strData(16))
+        gudtラジオボックス項目Data(intI).mintchkNm3_Y = CInt(strData(17))
+        gudtラジオボックス項目Data(intI).mstrchkNm3 = strData(18).Trim
 
-        gudtラジオボックス項目Data(intW).mblnchkNm3Flag = CBool(strData(15))
-        gudtラジオボックス項目Data(intW).mintchkNm3_X = CInt(strData(16))
-        gudtラジオボックス項目Data(intW).mintchkNm3_Y = CInt(strData(17))
-        gudtラジオボックス項目Data(intW).mstrchkNm3 = (strData(18)).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm4Flag = CBool(strData(19))
+        gudtラジオボックス項目Data(intI).mintchkNm4_X = CInt(strData(20))
+        gudtラジオボックス項目Data(intI).mintchkNm4_Y = CInt(strData(21))
+        gudtラジオボックス項目Data(intI).mstrchkNm4 = strData(22).Trim
 
-        gudtラジオボックス項目Data(intW).mblnchkNm4Flag = CBool(strData(19))
-        gudtラジオボックス項目Data(intW).mintchkNm4_X = CInt(strData(20))
-        gudtラジオボックス項目Data(intW).mintchkNm4_Y = CInt(strData(21))
-        gudtラジオボックス項目Data(intW).mstrchkNm4 = (strData(22)).Trim
-
-        gudtラジオボックス項目Data(intW).mblnchkNm5Flag = CBool(strData(23))
-        gudtラジオボックス項目Data(intW).mintchkNm5_X = CInt(strData(24))
-        gudtラジオボックス項目Data(intW).mintchkNm5_Y = CInt(strData(25))
-        gudtラジオボックス項目Data(intW).mstrchkNm5 = (strData(26)).Trim
-        gudtラジオボックス項目Data(intW).mblnchkNm6Flag = CBool(strData(27))
-        gudtラジオボックス項目Data(intW).mintchkNm6_X = CInt(strData(28))
-        gudtラジオボックス項目Data(intW).mintchkNm6_Y = CInt(strData(29))
-        gudtラジオボックス項目Data(intW).mstrchkNm6 = (strData(30)).Trim
-        gudtラジオボックス項目Data(intW).mblnchkNm7Flag = CBool(strData(31))
-        gudtラジオボックス項目Data(intW).mintchkNm7_X = CInt(strData(32))
-        gudtラジオボックス項目Data(intW).mintchkNm7_Y = CInt(strData(33))
-        gudtラジオボックス項目Data(intW).mstrchkNm7 = (strData(34)).Trim
-        gudtラジオボックス項目Data(intW).mblnchkNm8Flag = CBool(strData(35))
-        gudtラジオボックス項目Data(intW).mintchkNm8_X = CInt(strData(36))
-        gudtラジオボックス項目Data(intW).mintchkNm8_Y = CInt(strData(37))
-        gudtラジオボックス項目Data(intW).mstrchkNm8 = (strData(38)).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm5Flag = CBool(strData(23))
+        gudtラジオボックス項目Data(intI).mintchkNm5_X = CInt(strData(24))
+        gudtラジオボックス項目Data(intI).mintchkNm5_Y = CInt(strData(25))
+        gudtラジオボックス項目Data(intI).mstrchkNm5 = strData(26).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm6Flag = CBool(strData(27))
+        gudtラジオボックス項目Data(intI).mintchkNm6_X = CInt(strData(28))
+        gudtラジオボックス項目Data(intI).mintchkNm6_Y = CInt(strData(29))
+        gudtラジオボックス項目Data(intI).mstrchkNm6 = strData(30).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm7Flag = CBool(strData(31))
+        gudtラジオボックス項目Data(intI).mintchkNm7_X = CInt(strData(32))
+        gudtラジオボックス項目Data(intI).mintchkNm7_Y = CInt(strData(33))
+        gudtラジオボックス項目Data(intI).mstrchkNm7 = strData(34).Trim
+        gudtラジオボックス項目Data(intI).mblnchkNm8Flag = CBool(strData(35))
+        gudtラジオボックス項目Data(intI).mintchkNm8_X = CInt(strData(36))
+        gudtラジオボックス項目Data(intI).mintchkNm8_Y = CInt(strData(37))
+        gudtラジオボックス項目Data(intI).mstrchkNm8 = strData(38).Trim
 
     End Sub
 #End Region
@@ -760,41 +750,38 @@ Public Class mFrmSK5034
     ''' becomes 10 and non-numeric text throws.
     ''' </summary>
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intW As Integer
 
-        intW = intI
-
-        gudt項目Data(intW).mstrName = strData(1)
-        gudt項目Data(intW).mintFlag = CInt(strData(2))
-        gudt項目Data(intW).mintKey = CInt(strData(3))
-        gudt項目Data(intW).mintPosX = CInt(strData(4))
-        gudt項目Data(intW).mintPosY = CInt(strData(5))
-        gudt項目Data(intW).mintIndex = CInt(strData(6))
-        gudt項目Data(intW).mintTabStop = CInt(strData(7))
-        gudt項目Data(intW).mintHome = CInt(strData(8))
-        gudt項目Data(intW).mintOrder = CInt(strData(9))
-        gudt項目Data(intW).mintNoteFlag = CInt(strData(10))
-        gudt項目Data(intW).mstrNoteContents = strData(11)
+        gudt項目Data(intI).mstrName = strData(1)
+        gudt項目Data(intI).mintFlag = CInt(strData(2))
+        gudt項目Data(intI).mintKey = CInt(strData(3))
+        gudt項目Data(intI).mintPosX = CInt(strData(4))
+        gudt項目Data(intI).mintPosY = CInt(strData(5))
+        gudt項目Data(intI).mintIndex = CInt(strData(6))
+        gudt項目Data(intI).mintTabStop = CInt(strData(7))
+        gudt項目Data(intI).mintHome = CInt(strData(8))
+        gudt項目Data(intI).mintOrder = CInt(strData(9))
+        gudt項目Data(intI).mintNoteFlag = CInt(strData(10))
+        gudt項目Data(intI).mstrNoteContents = strData(11)
         ' ToTxtFlag counts only when Flag is 1. With it, sub集計明細_共通項目作成 filters From to To;
         ' without it, From alone gives a single-value range.
-        If gudt項目Data(intW).mintFlag = 1 Then
-            gudt項目Data(intW).mintToTxtFlag = CInt(strData(12))
+        If gudt項目Data(intI).mintFlag = 1 Then
+            gudt項目Data(intI).mintToTxtFlag = CInt(strData(12))
         Else
-            gudt項目Data(intW).mintToTxtFlag = 0
+            gudt項目Data(intI).mintToTxtFlag = 0
         End If
         ' Index 16 (品番) keeps its limits as text because its upper limit is letters, which CLng
         ' would reject.
         If intI = 16 Then
-            gudt項目Data(intW).mstrInitFrom = strData(13)
-            gudt項目Data(intW).mstrInitTo = strData(14).Trim
+            gudt項目Data(intI).mstrInitFrom = strData(13)
+            gudt項目Data(intI).mstrInitTo = strData(14).Trim
         Else
-            gudt項目Data(intW).mlngInitFrom = CLng(strData(13))
-            gudt項目Data(intW).mlngInitTo = CLng(strData(14))
+            gudt項目Data(intI).mlngInitFrom = CLng(strData(13))
+            gudt項目Data(intI).mlngInitTo = CLng(strData(14))
         End If
-        gudt項目Data(intW).mintNnsMaxByte = CInt(strData(15))
-        gudt項目Data(intW).mintCopyFlag = CInt(strData(16))
-        gudt項目Data(intW).mstrMemo1 = strData(17)
-        gudt項目Data(intW).mstrMemo2 = strData(18)
+        gudt項目Data(intI).mintNnsMaxByte = CInt(strData(15))
+        gudt項目Data(intI).mintCopyFlag = CInt(strData(16))
+        gudt項目Data(intI).mstrMemo1 = strData(17)
+        gudt項目Data(intI).mstrMemo2 = strData(18)
 
     End Sub
 #End Region
@@ -830,41 +817,38 @@ Public Class mFrmSK5034
     ''' fields.
     ''' </summary>
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intW As Integer
 
-        intW = intI
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm1 = strData(1)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm2 = strData(2)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm3 = strData(3)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm4 = strData(4)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm5 = strData(5)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm6 = strData(6)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm7 = strData(7)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm8 = strData(8)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm9 = strData(9)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm10 = strData(10)
 
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm1 = strData(1)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm2 = strData(2)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm3 = strData(3)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm4 = strData(4)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm5 = strData(5)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm6 = strData(6)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm7 = strData(7)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm8 = strData(8)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm9 = strData(9)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm10 = strData(10)
-
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm11 = strData(11)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm12 = strData(12)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm13 = strData(13)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm14 = strData(14)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm15 = strData(15)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm16 = strData(16)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm17 = strData(17)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm18 = strData(18)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm19 = strData(19)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm20 = strData(20)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm21 = strData(21)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm22 = strData(22)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm23 = strData(23)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm24 = strData(24)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm25 = strData(25)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm26 = strData(26)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm27 = strData(27)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm28 = strData(28)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm29 = strData(29)
-        gudt帳票ヘッダー項目Data(intW).mstrHeaderNm30 = strData(30)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm11 = strData(11)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm12 = strData(12)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm13 = strData(13)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm14 = strData(14)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm15 = strData(15)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm16 = strData(16)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm17 = strData(17)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm18 = strData(18)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm19 = strData(19)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm20 = strData(20)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm21 = strData(21)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm22 = strData(22)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm23 = strData(23)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm24 = strData(24)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm25 = strData(25)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm26 = strData(26)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm27 = strData(27)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm28 = strData(28)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm29 = strData(29)
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm30 = strData(30)
 
     End Sub
 #End Region
@@ -1076,7 +1060,6 @@ Public Class mFrmSK5034
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
 
-        Dim strWRITE_FILE_NAME As String
         Dim intWRITE_STATUS As Integer
 
         '-----------------------------------------------------------------------
@@ -1109,7 +1092,6 @@ Public Class mFrmSK5034
         '   ＣＳＶ書込みファイル名取得
         '-----------------------------------------------------------------------
         gobjCommDB.pfcCSV_Write_Main()
-        strWRITE_FILE_NAME = gobjCommDB.mstrCSV_Write_File_Name
         intWRITE_STATUS = gobjCommDB.mintCSV_Write_Status
 
         '-----------------------------------------------------------------------
@@ -1189,10 +1171,6 @@ Public Class mFrmSK5034
     Private Function fncCSV_Write_Title() As Boolean
         Dim intI As Integer
         Dim strCSV_DATA As String
-        Dim strTitle(6 + 1) As String
-        Dim intYY As Integer
-        Dim intMM As Integer
-        Dim intDD As Integer
 
         strCSV_DATA = ""
         ' Four empty cells line up with the four name columns of the next line. Each period then
@@ -1253,13 +1231,8 @@ Public Class mFrmSK5034
         Dim intLOOP_CNT As Integer          ' ループ数
         Dim intI As Integer                 ' Index:I
 
-        Dim intBUMON_Back As Integer
-        Dim intHINBAN_Back As Integer
-
         Dim dtrows As DataRow
         Dim strCSV_DATA As String
-        Dim intMM As Integer                '
-        Dim intYY As Integer                '---
         Dim decUKEI As Decimal
         Dim decDKEI As Decimal
 
@@ -1419,8 +1392,6 @@ Public Class mFrmSK5034
     '  データファイル書込み
     '------------------------------------------------------------------------------
     Private Function FncCSV_Write(ByVal strData As String) As Boolean
-
-        Dim strCSV_READ_FILE_NAME As String
 
         FncCSV_Write = True
 
@@ -1914,7 +1885,6 @@ Public Class mFrmSK5034
     '   実行条件チェック
     '------------------------------
     Private Function fnc実行条件チェック() As Boolean
-        Dim blnRtn As Boolean
 
         '------------------------------------
         '   初期設定
@@ -1950,7 +1920,6 @@ Public Class mFrmSK5034
     ''' weeks. rbn2_1 gives gintType_S 0, which the order queries receive as .gintH_Type.
     ''' </summary>
     Private Sub Sub条件把握()
-        Dim strTemp As String
 
         With gFrmプリント範囲
 
@@ -2515,7 +2484,6 @@ Public Class mFrmSK5034
     ''' </summary>
     Private Function fncPDFFile_Out() As Integer
 
-        Dim strWRITE_FILE_NAME As String
         Dim intWRITE_STATUS As Integer
 
 
@@ -2530,7 +2498,6 @@ Public Class mFrmSK5034
         '   書込みファイル名取得
         '-----------------------------------------------------------------------
         gobjCommDB.pfcCSV_Write_Main()
-        strWRITE_FILE_NAME = gobjCommDB.mstrCSV_Write_File_Name
         intWRITE_STATUS = gobjCommDB.mintCSV_Write_Status
 
 
@@ -2572,16 +2539,10 @@ Public Class mFrmSK5034
 #Region "Function Fncデータ取得実行() As Boolean"
     Private Function Fncデータ取得実行() As Boolean
         Dim strSort As String
-        Dim intSIRADate_SS As Integer
         Dim intSIRADate_E As Integer
-        Dim intURADate_S As Integer
-        Dim intURADate_E As Integer
         Dim intI As Integer
 
         Dim intGetDate As Integer
-        Dim dtCBaseDate As DateTime         '更新処理の基準日付
-        Dim decRec_Cnt As Decimal
-        Dim intF As Integer = 0
 
         Dim dtbTEMP As DataTable
         Dim dvwSORT As DataView

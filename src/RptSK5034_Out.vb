@@ -144,7 +144,7 @@ Public Class RptSK5034_Out
         ' A zero sales amount prints the number 0 instead of a percentage and avoids a division by
         ' zero. Otherwise "#0.00%" multiplies the ratio by 100. For example, DKEI 2500 over UKEI
         ' 10000 prints "25.00%".
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU0").Value = 0
         Else
             Me.Fields("RITU0").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -157,7 +157,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_1"))
         decDkei = CDec(Row_M("DKEI_1"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU1").Value = 0
         Else
             Me.Fields("RITU1").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -170,7 +170,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_2"))
         decDkei = CDec(Row_M("DKEI_2"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU2").Value = 0
         Else
             Me.Fields("RITU2").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -183,7 +183,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_3"))
         decDkei = CDec(Row_M("DKEI_3"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU3").Value = 0
         Else
             Me.Fields("RITU3").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -196,7 +196,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_4"))
         decDkei = CDec(Row_M("DKEI_4"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU4").Value = 0
         Else
             Me.Fields("RITU4").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -209,7 +209,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_5"))
         decDkei = CDec(Row_M("DKEI_5"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU5").Value = 0
         Else
             Me.Fields("RITU5").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -222,7 +222,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_6"))
         decDkei = CDec(Row_M("DKEI_6"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU6").Value = 0
         Else
             Me.Fields("RITU6").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率
@@ -237,7 +237,7 @@ Public Class RptSK5034_Out
         decUkei = CDec(Row_M("UKEI_9"))
         decDkei = CDec(Row_M("DKEI_9"))
 
-        If decUkei = 0 Or decUkei = 0 Then
+        If decUkei = 0 Then
             Me.Fields("RITU9").Value = 0
         Else
             Me.Fields("RITU9").Value = Format(decDkei / decUkei, "#0.00%")      '粗利率

@@ -1275,7 +1275,7 @@ Public Class mFrmSK5034
                 ' 45.00%. A zero UKEI writes 0 instead of dividing.
                 decUKEI = CDec(dtrows("UKEI_0"))
                 decDKEI = CDec(dtrows("DKEI_0"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1286,7 +1286,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_1"))
                 decDKEI = CDec(dtrows("DKEI_1"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1297,7 +1297,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_2"))
                 decDKEI = CDec(dtrows("DKEI_2"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1308,7 +1308,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_3"))
                 decDKEI = CDec(dtrows("DKEI_3"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1319,7 +1319,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_4"))
                 decDKEI = CDec(dtrows("DKEI_4"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1330,7 +1330,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_5"))
                 decDKEI = CDec(dtrows("DKEI_5"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -1341,7 +1341,7 @@ Public Class mFrmSK5034
 
                 decUKEI = CDec(dtrows("UKEI_6"))
                 decDKEI = CDec(dtrows("DKEI_6"))
-                If decUKEI = 0 Or decUKEI = 0 Then
+                If decUKEI = 0 Then
                     strCSV_DATA = strCSV_DATA + "0,"
                 Else
                     strCSV_DATA = strCSV_DATA & Format(decDKEI / decUKEI, "#0.00%") & ","
@@ -2234,7 +2234,7 @@ Public Class mFrmSK5034
             If gudt項目Data(16).mintFlag = 1 Then
                 ' 品番 is compared as text and passed through gstrHINBANFrom and gstrHINBANTo
                 ' instead of lngFrom and lngTo; its filter flag is gPara基本(26).
-                If CStr(gFrmプリント範囲.txt品番From.Text).Trim = "" And CStr(gFrmプリント範囲.txt品番To.Text) >= "zzzzzzzzzzzzzzz" Then
+                If gFrmプリント範囲.txt品番From.Text.Trim = "" And gFrmプリント範囲.txt品番To.Text >= "zzzzzzzzzzzzzzz" Then
                     '入力なし
                 Else
                     .gPara基本(26).blnWhereFlag = True

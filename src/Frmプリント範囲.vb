@@ -16,13 +16,13 @@ Public Class Frmプリント範囲
     ''' <summary>フォーカス喪失・取得: e = 項目番号 1..23、自由選択 101 店舗 102 部門 103 仕入 104 メーカー 105 季節</summary>
     Public Event Frmプリント範囲_Lost(ByVal e As Integer)
     Public Event Frmプリント範囲_Got(ByVal e As Integer)
-    Public Event Frmプリント範囲_Txtchg(ByVal e As Integer)
+    Public Event Frmプリント範囲_TxtChg(ByVal e As Integer)
     ''' <summary>ラジオ・チェックの変更: e = 選択肢番号</summary>
     Public Event Frmプリント範囲_Rbn1Chg(ByVal e As Integer)
     Public Event Frmプリント範囲_Rbn2Chg(ByVal e As Integer)
     Public Event Frmプリント範囲_Rbn3Chg(ByVal e As Integer)
     Public Event Frmプリント範囲_Chk1Chg(ByVal e As Integer)
-    Public Event Frmプリント範囲_Chk2chg(ByVal e As Integer)
+    Public Event Frmプリント範囲_Chk2Chg(ByVal e As Integer)
 #End Region
 
 #Region "呼び出し側が設定する項目"
@@ -353,7 +353,7 @@ Public Class Frmプリント範囲
     End Sub
 
     Private Sub subTxt_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        RaiseEvent Frmプリント範囲_Txtchg(CInt(CType(sender, Control).Tag))
+        RaiseEvent Frmプリント範囲_TxtChg(CInt(CType(sender, Control).Tag))
     End Sub
 
     ''' <summary>選ばれたラジオだけ RbnNChg(M) を上げる (Tag = N * 100 + M)</summary>
@@ -381,7 +381,7 @@ Public Class Frmプリント範囲
             Case 1
                 RaiseEvent Frmプリント範囲_Chk1Chg(intTag Mod 100)
             Case 2
-                RaiseEvent Frmプリント範囲_Chk2chg(intTag Mod 100)
+                RaiseEvent Frmプリント範囲_Chk2Chg(intTag Mod 100)
         End Select
     End Sub
 #End Region

@@ -241,12 +241,12 @@ Public Class mFrmSK5034
             AddHandler .Frmプリント範囲_TxtIn, AddressOf gFrmプリント範囲_TxtIn
             AddHandler .Frmプリント範囲_Lost, AddressOf gFrmプリント範囲_Lost
             AddHandler .Frmプリント範囲_Got, AddressOf gFrmプリント範囲_Got
-            AddHandler .Frmプリント範囲_Txtchg, AddressOf gFrmプリント範囲_TxtChg
+            AddHandler .Frmプリント範囲_TxtChg, AddressOf gFrmプリント範囲_TxtChg
             AddHandler .Frmプリント範囲_Rbn1Chg, AddressOf gFrmプリント範囲_Rbn1Chg
             AddHandler .Frmプリント範囲_Rbn2Chg, AddressOf gFrmプリント範囲_Rbn2Chg
             AddHandler .Frmプリント範囲_Rbn3Chg, AddressOf gFrmプリント範囲_Rbn3Chg
             AddHandler .Frmプリント範囲_Chk1Chg, AddressOf gFrmプリント範囲_Chk1Chg
-            AddHandler .Frmプリント範囲_Chk2chg, AddressOf gFrmプリント範囲_Chk2Chg
+            AddHandler .Frmプリント範囲_Chk2Chg, AddressOf gFrmプリント範囲_Chk2Chg
 
             .mstr画面定義_File = mstr画面定義_File
             ReDim .gudtCommandData(UBound(gudtCommandData) + 1)

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A master object of the program: it holds the shared connection and gobjCommDB. The masters that
-''' the jobs read (部門, システム) inherit it; the others only receive the two.
+''' the program reads (部門, システム) inherit it; the others only receive the two.
 ''' </summary>
 Public Class clsMaster
     Public mcnnMate As Npgsql.NpgsqlConnection

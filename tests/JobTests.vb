@@ -1,5 +1,6 @@
 ''' <summary>
-''' One short test per job, all against the one running program (tests run in name order, F1 last).
+''' One short test for each thing the program does, all against the one running program (tests run
+''' in name order, F1 last).
 ''' </summary>
 <TestCaseOrderer("SK5034.Tests.ByNameOrderer", "SK5034.Tests")>
 Partial Public Class ProgramTests

@@ -1,6 +1,7 @@
 ''' <summary>
-''' The rules the jobs rest on: the periods, the base-date split of the fetch, the 品番区分 rows and
-''' 品番数, the filters of the aggregation dialog, the report's department totals, message 90.
+''' The rules that the program's work rests on: the periods, the base-date split of the fetch, the
+''' 品番区分 rows and 品番数, the filters of the aggregation dialog, the report's department totals,
+''' message 90.
 ''' </summary>
 Partial Public Class ProgramTests
 
